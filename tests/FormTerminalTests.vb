@@ -37,7 +37,7 @@ Public Class FormTerminalTests
     End Function
 
     Private Sub StopDevice(ByVal link As String)
-        Devices(link).Kill()
+        Process.Start("kill", Devices(link).Id.ToString()).WaitForExit()  ' socat removes the link.
         Devices(link).WaitForExit()
         Devices.Remove(link)
     End Sub
@@ -87,7 +87,7 @@ Public Class FormTerminalTests
         Dim ports As String() = SerialPort.GetPortNames()
         Array.Sort(ports)
         Assert.Equal(ports, Form.ComboBoxDeviceName.Items.Cast(Of String))
-        Assert.Equal(0, Form.ComboBoxDeviceName.SelectedIndex)
+        Assert.Equal(If(ports.Length > 0, 0, -1), Form.ComboBoxDeviceName.SelectedIndex)
         Assert.Equal("Read bytes: 0", Form.ToolStripStatusRead.Text)
         Assert.Equal("Write bytes: 0", Form.ToolStripStatusWrite.Text)
     End Sub
@@ -96,5 +96,96 @@ Public Class FormTerminalTests
     Public Sub ByteToAscii_NamesControlBytesAndKeepsLineEnds()
         Assert.Equal("<NUL><STX>A <HT>" & vbCr & vbLf & "<SUB><US>~<DEL>" & ChrW(&H80) & ChrW(&HE9),
             modByteConversions.ByteToAscii({0, 2, 65, 32, 9, 13, 10, 26, 31, 126, 127, &H80, &HE9}))
+    End Sub
+
+    <Fact>
+    Public Sub ReadDataLog_SavesWhatCameAndClosesThePort()
+        Dim log As Byte() = Text.Encoding.ASCII.GetBytes("time,temp" & vbCrLf & "12:00,21.5" & vbTab & vbCrLf)
+        Form.ComboBoxDeviceName.SelectedItem = StartDevice(1, log)
+        Read("Cancel")
+        Assert.Equal("Write bytes: 0", Form.ToolStripStatusWrite.Text)
+        Assert.False(Form.ComPort.Active)
+
+        Dim csv As String = Read("CSV", "OK")
+        Assert.False(Form.btnRead.Enabled Or Form.BtnClear.Enabled)
+        Assert.Equal("Write bytes: 7", Form.ToolStripStatusWrite.Text)
+        WaitFor("File Saved as:  " & csv)
+        Assert.Equal(modByteConversions.ByteToAscii(log) & "<SUB>", File.ReadAllText(csv))
+        Assert.Equal("Read bytes: " & (log.Length + 1), Form.ToolStripStatusRead.Text)
+        Assert.False(Form.ComPort.Active)
+
+        Form.ComPort.DeviceName = "\\.\/dev/ttyUSB99"
+        Read("CSV", "OK")
+        Assert.Contains("Com Port Not Found", Seen)
+    End Sub
+
+    <Fact>
+    Public Sub ReadTimeout_AsksWhetherToSave()
+        Form.ComboBoxDeviceName.SelectedItem = StartDevice(2)
+        Dim csv As String = Read("CSV", "Yes", "OK")
+        WaitFor("File Saved as:  " & csv)
+        Assert.Equal("", File.ReadAllText(csv))
+        Assert.False(Form.ComPort.Active)
+
+        csv = Read("CSV", "No", "OK")
+        WaitFor("File Not Saved.")
+        Assert.False(File.Exists(csv))
+        Assert.False(Form.ComPort.Active)
+    End Sub
+
+    <Fact>
+    Public Sub ClearDataLog_ClearsOnlyWhenTheDeviceEchoes()
+        Form.ComboBoxDeviceName.SelectedItem = StartDevice(3, {65, 66})
+        Answers.Enqueue("OK")
+        Form.BtnClear.PerformClick()
+        WaitFor("Data log cleared!", 40)
+        Assert.False(Form.ComPort.Active)
+        Dim csv As String = Read("CSV", "OK")
+        WaitFor("File Saved as:  " & csv)
+        Assert.Equal("<SUB>", File.ReadAllText(csv))
+
+        Form.ComboBoxDeviceName.SelectedItem = StartDevice(4)
+        Answers.Enqueue("OK")
+        Form.BtnClear.PerformClick()
+        WaitFor("No Reply!  Data log was NOT cleared!")
+        Assert.False(Form.ComPort.Active)
+    End Sub
+
+    <Fact>
+    Public Sub Ports_AreFollowedAsTheyComeAndGo()
+        Dim chosen As String = StartDevice(5)
+        Form.ComboBoxDeviceName.SelectedItem = chosen
+        Dim other As String = StartDevice(6)
+        Assert.Equal(chosen, Form.ComboBoxDeviceName.Text)
+        StopDevice(other)
+        Pump(5, Function() Not Form.ComboBoxDeviceName.Items.Contains(other))
+        Assert.DoesNotContain(other, Form.ComboBoxDeviceName.Items.Cast(Of String))
+        Assert.Equal(chosen, Form.ComboBoxDeviceName.Text)
+
+        Read("CSV", "OK")
+        StopDevice(chosen)
+        WaitFor("Error:  Com Port in-use by this application was removed!")
+        Assert.False(Form.ComPort.Active Or Form.btnRead.Enabled Or Form.BtnClear.Enabled)
+    End Sub
+
+    <Fact>
+    Public Sub ComErrors_CountAnInputBufferOverflow()
+        Form.ComboBoxDeviceName.SelectedItem = StartDevice(7, Enumerable.Repeat(CByte(65), 20000).ToArray())
+        Read("CSV", "No", "OK")
+        Pump(1.8)
+        Thread.Sleep(3500)  ' The form's thread is busy while the log arrives.
+        Pump(5, Function() Form.lblRxOverflow.Text <> "0")
+        Assert.Equal("1", Form.lblRxOverflow.Text)
+    End Sub
+
+    <Fact>
+    Public Sub Exit_AsksFirst()
+        Answers.Enqueue("No")
+        Form.Close()
+        Assert.True(Form.Visible)
+        Answers.Enqueue("Yes")
+        Form.Close()
+        Assert.Equal({"Are you sure to exit?", "Are you sure to exit?"}, Seen)
+        Assert.True(Form.IsDisposed)
     End Sub
 End Class
