@@ -199,6 +199,7 @@ Partial Public Class FormTerminal
                         ComPort.Active = False
                         MsgBox("File Saved as:  " & Path, , "ZENRATRA Datalog Retriever")
                     Catch ex As Exception
+                        ComPort.Active = False
                         MsgBox("Error Writing File:  " & ex.Message, , "ZENRATRA Datalog Retriever")
                     End Try
 
@@ -239,9 +240,14 @@ Partial Public Class FormTerminal
             TimerTimeout.Enabled = False    '-- Disable timer so MsgBox can pop up.
             If MsgBox("Com Timeout: End of File character not received." & _
                    "  Would you like to save the file anyway?", MsgBoxStyle.YesNo, "ZENRATRA Datalog Retriever") = MsgBoxResult.Yes Then
-                System.IO.File.WriteAllText(Path, sb.ToString)
-                ComPort.Active = False
-                MsgBox("File Saved as:  " & Path, , "ZENRATRA Datalog Retriever")
+                Try
+                    System.IO.File.WriteAllText(Path, sb.ToString)
+                    ComPort.Active = False
+                    MsgBox("File Saved as:  " & Path, , "ZENRATRA Datalog Retriever")
+                Catch ex As Exception
+                    ComPort.Active = False
+                    MsgBox("Error Writing File:  " & ex.Message, , "ZENRATRA Datalog Retriever")
+                End Try
             Else
                 MsgBox("File Not Saved.", , "ZENRATRA Datalog Retriever")
                 ComPort.Active = False
@@ -356,9 +362,9 @@ Partial Public Class FormTerminal
         'Set the Tallarix device to communicate with if not already set
         ComPort.DeviceName = "\\.\" & ComboBoxDeviceName.Text
 
-        ' The buttons are enabled only when a device is selected and no read is running
-        ' (TimerTimeout off).
-        If ComboBoxDeviceName.SelectedIndex >= 0 And TimerTimeout.Enabled = False Then
+        ' The buttons are enabled only when a device is selected, no read is running
+        ' (TimerTimeout off) and the port is closed.
+        If ComboBoxDeviceName.SelectedIndex >= 0 And TimerTimeout.Enabled = False And Not ComPort.Active Then
             ButtonOpen.Enabled = True
             ButtonConfig.Enabled = True
             btnRead.Enabled = True

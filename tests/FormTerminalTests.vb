@@ -82,6 +82,14 @@ Public Class FormTerminalTests
         Return csv
     End Function
 
+    ' Reads into a file name that a folder takes once the dialog has closed, so the save fails.
+    Private Sub ReadIntoAFolder(ByVal ParamArray answers As String())
+        Dim csv As String = Read(answers)
+        Directory.CreateDirectory(csv)
+        WaitFor("Error Writing File:  Access to the path '" & csv & "' is denied.")
+        Assert.False(Form.ComPort.Active)
+    End Sub
+
     <Fact>
     Public Sub Start_ListsThePortsWithTheFirstSelected()
         Dim ports As String() = SerialPort.GetPortNames()
@@ -113,6 +121,7 @@ Public Class FormTerminalTests
         Assert.Equal(modByteConversions.ByteToAscii(log) & "<SUB>", File.ReadAllText(csv))
         Assert.Equal("Read bytes: " & (log.Length + 1), Form.ToolStripStatusRead.Text)
         Assert.False(Form.ComPort.Active)
+        ReadIntoAFolder("CSV", "OK")
 
         Form.ComPort.DeviceName = "\\.\/dev/ttyUSB99"
         Read("CSV", "OK")
@@ -131,6 +140,7 @@ Public Class FormTerminalTests
         WaitFor("File Not Saved.")
         Assert.False(File.Exists(csv))
         Assert.False(Form.ComPort.Active)
+        ReadIntoAFolder("CSV", "Yes", "OK")
     End Sub
 
     <Fact>
