@@ -382,7 +382,7 @@ Partial Public Class FormTerminal
 
         SetModemStatus()
 
-        ComPort.Characters.Eof = Convert.ToByte(&H1A) 'End of file character
+        ComPort.Characters.Eof = &H1A 'End of file character
 
     End Sub
 
@@ -574,7 +574,7 @@ Partial Public Class FormTerminal
 
         SetModemStatus()
 
-        ComPort.Characters.Eof = Convert.ToByte(&H1A) 'End of file character
+        ComPort.Characters.Eof = &H1A 'End of file character
 
     End Sub
 
