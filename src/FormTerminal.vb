@@ -276,8 +276,7 @@ Partial Public Class FormTerminal
             ' Lets the label and bar paint before the loop blocks the UI thread for about 30
             ' seconds.
             Application.DoEvents()
-            ' The count must not exceed ProgressBar1.Maximum (30), or setting Value throws.
-            For i = 1 To 30
+            For i = 1 To ProgressBar1.Maximum
                 ProgressBar1.Value += 1
                 Thread.Sleep(1000)
             Next
